@@ -66,11 +66,11 @@ Module MemoryPAT_Data
 
             ' Fill the header
             ws.Cells("A:K").Style.Fill.PatternType = Style.ExcelFillStyle.Solid
-            ws.Cells("A:C").Style.Fill.BackgroundColor.SetColor(Drawing.Color.Lavender)
-            ws.Cells("D:D").Style.Fill.BackgroundColor.SetColor(Drawing.Color.PaleGreen)
-            ws.Cells("E:G").Style.Fill.BackgroundColor.SetColor(Drawing.Color.LightSalmon)
-            ws.Cells("H:J").Style.Fill.BackgroundColor.SetColor(Drawing.Color.PaleGoldenrod)
-            ws.Cells("K:K").Style.Fill.BackgroundColor.SetColor(Drawing.Color.LightCyan)
+            ws.Cells("A:C").Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.Lavender)
+            ws.Cells("D:D").Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.PaleGreen)
+            ws.Cells("E:G").Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.LightSalmon)
+            ws.Cells("H:J").Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.PaleGoldenrod)
+            ws.Cells("K:K").Style.Fill.BackgroundColor.SetColor(System.Drawing.Color.LightCyan)
 
             ' Build a fancy box
             ws.Cells("A1:K1").Style.Border.Top.Style = Style.ExcelBorderStyle.Medium
