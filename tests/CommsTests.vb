@@ -23,12 +23,10 @@ Public Class CommsTests
         Dim stored As Byte() = TesterFixture.Records(12)
         File.WriteAllBytes(TesterFixture.RecordsFile, stored)
         Assert.Equal(12, getRecordCount())
-        Dim before As String() = New DirectoryInfo(datafiles).GetFiles().Select(Function(f) f.Name).ToArray()
         RecordStart = 5
         NumOfRecords = 8
         downloadingData = True
-        downloadRawDataToFile()
-        Dim saved As FileInfo = New DirectoryInfo(datafiles).GetFiles().Single(Function(f) Not before.Contains(f.Name))
+        Dim saved As FileInfo = TesterFixture.NewFile(datafiles, AddressOf downloadRawDataToFile)
         Assert.Matches("^MemoryPAT - \d{4}\.\d\d\.\d\d - \d\d\.\d\d\.\d\d - 8 records\.dat$", saved.Name)
         Assert.Equal(stored.Skip(4 * 21), File.ReadAllBytes(saved.FullName))
         Assert.False(downloadingData)

@@ -37,15 +37,9 @@ Public Class ExportTests
         Return stored.Skip(index * 21).Take(21).ToArray()
     End Function
 
-    Private Shared Function NewFile(folder As String, export As Action) As FileInfo
-        Dim before As String() = New DirectoryInfo(folder).GetFiles().Select(Function(f) f.Name).ToArray()
-        export()
-        Return New DirectoryInfo(folder).GetFiles().Single(Function(f) Not before.Contains(f.Name))
-    End Function
-
     <Fact>
     Public Sub ExportCSV_WritesHeaderAndOneLinePerRecord()
-        Dim csv As FileInfo = NewFile(UserPath & "\csv\", Sub() exportCSV("export.dat"))
+        Dim csv As FileInfo = TesterFixture.NewFile(UserPath & "\csv\", Sub() exportCSV("export.dat"))
         Dim lines As String() = File.ReadAllLines(csv.FullName)
         Assert.Equal(".csv", csv.Extension)
         Assert.StartsWith("Unique Test ID, Test type, Overall P/F,", lines(0))
@@ -55,7 +49,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub ExportXLS_WritesHeaderRowsAndOneRowPerRecord()
-        Dim xlsx As FileInfo = NewFile(UserPath & "\xls\", Sub() exportXLS("export.dat"))
+        Dim xlsx As FileInfo = TesterFixture.NewFile(UserPath & "\xls\", Sub() exportXLS("export.dat"))
         Using package As New OfficeOpenXml.ExcelPackage(xlsx)
             Dim sheet As OfficeOpenXml.ExcelWorksheet = package.Workbook.Worksheets("MemoryPAT records")
             Assert.Equal("Test & Overall Outcome", sheet.Cells("A1").Text)

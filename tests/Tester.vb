@@ -42,6 +42,13 @@ Public Class TesterFixture
         Return Enumerable.Range(1, count).SelectMany(Function(i) Record(CUInt(i), CByte(i Mod 4), CUShort(i), CUInt(i * 1000000))).ToArray()
     End Function
 
+    ' The one file that the action adds to the folder.
+    Public Shared Function NewFile(folder As String, action As Action) As FileInfo
+        Dim before As String() = New DirectoryInfo(folder).GetFiles().Select(Function(f) f.Name).ToArray()
+        action()
+        Return New DirectoryInfo(folder).GetFiles().Single(Function(f) Not before.Contains(f.Name))
+    End Function
+
     Private Shared Function BigEndian(value As UInteger) As Byte()
         Dim bytes As Byte() = BitConverter.GetBytes(value)
         Array.Reverse(bytes)
