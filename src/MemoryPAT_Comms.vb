@@ -160,6 +160,7 @@ Module MemoryPAT_Comms
             Return arrByte
         End If
 
+        file.Close()
         Return arrByte
 
     End Function
@@ -192,8 +193,8 @@ Module MemoryPAT_Comms
             Array.Resize(ByteArray, CurrentLength + PacketData.Length)
             Array.Copy(PacketData, 0, ByteArray, CurrentLength, PacketData.Length)
             executeCommand(Command.ACK)
-            ' The Double result is rounded to Integer, e.g. 192 bytes / 21 = 9.14 gives 9.
-            NumOfDataRecords = (ByteArray.Length) / 21          ' 1 result take up 21 bytes
+            ' Integer division leaves out a partial record, e.g. 192 bytes \ 21 gives 9.
+            NumOfDataRecords = (ByteArray.Length) \ 21          ' 1 result take up 21 bytes
             processResponse()  ' Return the next set of data... we hope!
 
         End While
@@ -243,7 +244,7 @@ Module MemoryPAT_Comms
 
         Dim index As Integer
         Dim sTimeout As Integer
-        Dim Details(225) As Byte
+        Dim Details(Packet.MAX_SIZE + 3) As Byte
 
         ' Read in the data ... assume length is PacketSize + 4, plus a timeout
         index = 0
@@ -329,9 +330,12 @@ Module MemoryPAT_Comms
 
         Try
 
-            ' Reconnecting sends its own NAKs through the one-argument overload before this write.
+            ' Reconnecting sends its own NAKs through the one-argument overload before this write,
+            ' and their replies replace PacketData, so the built command is kept aside meanwhile.
             If COMPort.IsOpen = False Then
+                Dim Frame() As Byte = PacketData
                 connectMemoryPAT()
+                PacketData = Frame
             End If
 
             ' Write the command

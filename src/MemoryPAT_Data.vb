@@ -97,7 +97,7 @@ Module MemoryPAT_Data
 
 
             ' Get the total number of records (21 bytes per record)
-            Dim Records As Integer = (downData.Length) / RECORDSIZE
+            Dim Records As Integer = (downData.Length) \ RECORDSIZE
 
             ReDim ByteArray(RECORDSIZE)
 
@@ -128,17 +128,18 @@ Module MemoryPAT_Data
             pck.Workbook.Properties.Company = "SyroVia Ltd."
 
             ' Automatically adjust the columns
-            ws.Cells("A2:C" & Records).AutoFitColumns()
-            ws.Cells("D1:D" & Records).AutoFitColumns()
-            ws.Cells("E2:G" & Records).AutoFitColumns()
-            ws.Cells("H2:J" & Records).AutoFitColumns()
-            ws.Cells("K1:K" & Records).AutoFitColumns()
+            ws.Cells("A2:C" & (Records + HEADER_OFFSET)).AutoFitColumns()
+            ws.Cells("D1:D" & (Records + HEADER_OFFSET)).AutoFitColumns()
+            ws.Cells("E2:G" & (Records + HEADER_OFFSET)).AutoFitColumns()
+            ws.Cells("H2:J" & (Records + HEADER_OFFSET)).AutoFitColumns()
+            ws.Cells("K1:K" & (Records + HEADER_OFFSET)).AutoFitColumns()
 
             ' Freeze the first 2 rows... so we can always see the header row
             ws.View.FreezePanes(3, 1)
 
             ' Save the file to disk
             pck.Save()
+            pck.Dispose()
 
 
             ' Open the file...
@@ -167,7 +168,7 @@ Module MemoryPAT_Data
             Dim textWriter As System.IO.TextWriter = New System.IO.StreamWriter(strFileName)
 
             ' Get the total number of records (21 bytes per record)
-            Dim Records As Integer = (downData.Length) / RECORDSIZE
+            Dim Records As Integer = (downData.Length) \ RECORDSIZE
 
 
             ReDim ByteArray(RECORDSIZE)

@@ -16,20 +16,25 @@ Public Class CommsTests
         Assert.Equal(3, getRecordCount())
     End Sub
 
-    ' As the window reads the count and a click on Download follows with 5 chosen: two data
-    ' frames, each acknowledged.
+    ' As the window reads the count and a click on Download follows with 5 chosen: a 225-byte
+    ' data frame and a 122-byte one, each acknowledged. The 11 bytes after record 20 are saved
+    ' but not counted in the name. Then from 17 with the port closed, so the command reconnects
+    ' before it is written.
     <Fact>
     Public Sub Download_FromStartRecord_SavesThoseRecords()
-        Dim stored As Byte() = TesterFixture.Records(12)
+        Dim stored As Byte() = TesterFixture.Records(20).Concat(New Byte(10) {}).ToArray()
         File.WriteAllBytes(TesterFixture.RecordsFile, stored)
-        Assert.Equal(12, getRecordCount())
-        RecordStart = 5
-        NumOfRecords = 8
-        downloadingData = True
-        Dim saved As FileInfo = TesterFixture.NewFile(datafiles, AddressOf downloadRawDataToFile)
-        Assert.Matches("^MemoryPAT - \d{4}\.\d\d\.\d\d - \d\d\.\d\d\.\d\d - 8 records\.dat$", saved.Name)
-        Assert.Equal(stored.Skip(4 * 21), File.ReadAllBytes(saved.FullName))
-        Assert.False(downloadingData)
+        Assert.Equal(20, getRecordCount())
+        For Each start As Integer In {5, 17}
+            RecordStart = start
+            NumOfRecords = 21 - start
+            downloadingData = True
+            Dim saved As FileInfo = TesterFixture.NewFile(datafiles, AddressOf downloadRawDataToFile)
+            Assert.Matches("^MemoryPAT - \d{4}\.\d\d\.\d\d - \d\d\.\d\d\.\d\d - " & (21 - start) & " records\.dat$", saved.Name)
+            Assert.Equal(stored.Skip((start - 1) * 21), File.ReadAllBytes(saved.FullName))
+            Assert.False(downloadingData)
+            disconnectMemoryPAT()
+        Next
     End Sub
 
     <Fact>

@@ -24,7 +24,8 @@ End Class
 
 <Collection("Tester")>
 Public Class ExportTests
-    Private ReadOnly stored As Byte() = TesterFixture.Records(5)
+    ' Five records and 11 bytes of a sixth, which the exports leave out.
+    Private ReadOnly stored As Byte() = TesterFixture.Records(5).Concat(New Byte(10) {}).ToArray()
 
     Public Sub New()
         For Each folder As String In {DataPath & "\datafiles\", UserPath & "\csv\", UserPath & "\xls\"}

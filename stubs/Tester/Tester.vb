@@ -7,7 +7,8 @@ Imports System.IO
 Module Tester
     Const STX As Byte = &H2, ETX As Byte = &H3
     Const NAK As Byte = 0, ACK As Byte = 1, D_DATA As Byte = 2, E_DATA As Byte = 3, R_COUNT As Byte = 7
-    Const RECORDSIZE As Integer = 21, MAX_DATA As Integer = 192
+    ' Downloads go out in data frames of the protocol's largest size.
+    Const RECORDSIZE As Integer = 21, MAX_DATA As Integer = 225
 
     Private ReadOnly input As Stream = Console.OpenStandardInput()
     Private ReadOnly output As Stream = Console.OpenStandardOutput()
