@@ -3,10 +3,6 @@
 Public Class CommsTests
     Private ReadOnly datafiles As String = DataPath & "\datafiles\"
 
-    Public Sub New()
-        Directory.CreateDirectory(datafiles)
-    End Sub
-
     ' The count's reply data, 00 00 00 03, holds a 3 just before the ETX: processResponse reads on
     ' to the ETX position all the same.
     <Fact>

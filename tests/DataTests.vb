@@ -28,7 +28,7 @@ Public Class ExportTests
     Private ReadOnly stored As Byte() = TesterFixture.Records(5).Concat(New Byte(10) {}).ToArray()
 
     Public Sub New()
-        For Each folder As String In {DataPath & "\datafiles\", UserPath & "\csv\", UserPath & "\xls\"}
+        For Each folder As String In {UserPath & "\csv\", UserPath & "\xls\"}
             Directory.CreateDirectory(folder)
         Next
         File.WriteAllBytes(DataPath & "\datafiles\export.dat", stored)
