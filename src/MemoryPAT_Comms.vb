@@ -89,9 +89,9 @@ Module MemoryPAT_Comms
         End Try
 
         ' Clear out all devices
-        executeCommand(0) ' NAK
+        executeCommand(Command.NAK)
         processResponse()
-        executeCommand(0) ' NAK
+        executeCommand(Command.NAK)
         processResponse()
     End Sub
 
@@ -120,9 +120,9 @@ Module MemoryPAT_Comms
     ''' confirmed.
     ''' </summary>
     Public Function eraseMemoryPAT()
-        executeCommand(3)   ' Erase
+        executeCommand(Command.E_DATA)
         processResponse()
-        If PacketType = 1 Then ' ACK
+        If PacketType = Command.ACK Then
             Return True
         End If
         Return False
@@ -259,7 +259,7 @@ Module MemoryPAT_Comms
         ' After the length byte, sTimeout counts down once per byte and reaches -1 exactly at the
         ' ETX position, e.g. length 0 gives -1 at index 3. A data byte equal to 3 therefore does
         ' not end the read.
-        While Not (Details(index) = &H3 And sTimeout < 0) '  ETX = 3
+        While Not (Details(index) = Packet.ETX And sTimeout < 0)
 
             While COMPort.BytesToRead > 0
                 index += 1
@@ -320,11 +320,11 @@ Module MemoryPAT_Comms
         Array.Resize(PacketData, data.Length + 4)
 
         ' Build the command
-        PacketData(0) = &H2
+        PacketData(0) = Packet.STX
         PacketData(1) = cmd
         PacketData(2) = data.Length
         Array.Copy(data, 0, PacketData, 3, data.Length)
-        PacketData(PacketData.Length - 1) = &H3
+        PacketData(PacketData.Length - 1) = Packet.ETX
 
         debugc("Length: " & data.Length)
 
@@ -365,7 +365,7 @@ Module MemoryPAT_Comms
             End If
 
             ' Write the command
-            COMPort.Write(New Byte() {&H2, cmd, 0, &H3}, 0, 4)
+            COMPort.Write(New Byte() {Packet.STX, cmd, Packet.NO_DATA, Packet.ETX}, 0, 4)
 
         Catch ex As Exception
             MsgBox("MemoryPAT Connection Error: " & ex.Message)
