@@ -63,7 +63,7 @@ Module MemoryPAT_Comms
 
         Dim strPortName As String = ""
 
-        Dim PortsToTry As New Dictionary(Of String, String)
+        Dim PortsToTry As Dictionary(Of String, String)
         PortsToTry = findCOM("MemoryPAT Tester - SyroVia") ' finds all devices called this name
 
         ' If several ports match, the last one the loop visits is used.
@@ -173,7 +173,6 @@ Module MemoryPAT_Comms
         Dim strFileName As String
         Dim RStart() As Byte
         Dim file As System.IO.FileStream
-        Dim tempNumOfRecords = NumOfRecords
 
         ' Set the record count, just incase we have to reconnect
         NumOfDataRecords = 0
@@ -228,11 +227,10 @@ Module MemoryPAT_Comms
 
         ' Process the answer
         Dim Count As Integer
-        ' This is the same array as PacketData, so the reverse happens in place. The reply must
-        ' hold at least four big-endian bytes, e.g. 00 00 00 0A gives 10.
-        Dim PacketReverse() As Byte = PacketData
-        Array.Reverse(PacketReverse)
-        Count = BitConverter.ToInt32(PacketReverse, 0)
+        ' The reverse happens in place. The reply must hold at least four big-endian bytes, e.g.
+        ' 00 00 00 0A gives 10.
+        Array.Reverse(PacketData)
+        Count = BitConverter.ToInt32(PacketData, 0)
 
         Return Count
     End Function
