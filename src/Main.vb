@@ -140,23 +140,23 @@ Public Class Main
     End Sub
 
     Private Sub ProgressThreadTask()
-        Dim filelen, minLeft As Integer
-        minLeft = 0
+        Dim recordsReceived, secondsLeft As Integer
+        secondsLeft = 0
         downProgress.Maximum = NumOfRecords
         downProgress.Step = 6
         ' Stops once the record count reaches the expected total, or as soon as downloadingData is
         ' cleared.
-        While Not ((filelen >= NumOfRecords) Or Not downloadingData)
+        While Not ((recordsReceived >= NumOfRecords) Or Not downloadingData)
 
-            If downloadedRecords() > filelen Then
-                filelen = downloadedRecords()
+            If downloadedRecords() > recordsReceived Then
+                recordsReceived = downloadedRecords()
                 ' For example, 600 records left with none received gives 600 / 6 * 3 = 300
                 ' seconds, shown as "5 minutes 0 seconds remaining".
-                minLeft = (NumOfRecords - filelen) / 6 * 3 'its around 3 seconds per 6 messages
-                lblRemaining.Text = minLeft Mod 60 & " seconds remaining"
+                secondsLeft = (NumOfRecords - recordsReceived) / 6 * 3 'its around 3 seconds per 6 messages
+                lblRemaining.Text = secondsLeft Mod 60 & " seconds remaining"
 
-                If (minLeft \ 60) >= 1 Then _
-                    lblRemaining.Text = minLeft \ 60 & " minutes " & lblRemaining.Text
+                If (secondsLeft \ 60) >= 1 Then _
+                    lblRemaining.Text = secondsLeft \ 60 & " minutes " & lblRemaining.Text
 
                 ' Each poll that sees new records moves the bar by one step of 6, whatever number
                 ' actually arrived.

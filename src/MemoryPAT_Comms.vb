@@ -241,32 +241,32 @@ Module MemoryPAT_Comms
     Public Sub processResponse()
 
         Dim index As Integer
-        Dim sTimeout As Integer
+        Dim dataLeft As Integer
         Dim Details(Packet.MAX_SIZE + 3) As Byte
 
-        ' Read in the data ... assume length is PacketSize + 4, plus a timeout
+        ' Read in the data ... assume length is PacketSize + 4
         index = 0
         ' The start value of 255 keeps the loop running until the length byte at index 2 has been
         ' read.
-        sTimeout = &HFF ' 255
+        dataLeft = &HFF ' 255
 
 
         Details(index) = CByte(COMPort.ReadByte)
 
 
-        ' After the length byte, sTimeout counts down once per byte and reaches -1 exactly at the
+        ' After the length byte, dataLeft counts down once per byte and reaches -1 exactly at the
         ' ETX position, e.g. length 0 gives -1 at index 3. A data byte equal to 3 therefore does
         ' not end the read.
-        While Not (Details(index) = Packet.ETX And sTimeout < 0)
+        While Not (Details(index) = Packet.ETX And dataLeft < 0)
 
             While COMPort.BytesToRead > 0
                 index += 1
                 Details(index) = CByte(COMPort.ReadByte)
 
                 If index = 2 Then
-                    sTimeout = Details(index)
+                    dataLeft = Details(index)
                 Else
-                    sTimeout -= 1
+                    dataLeft -= 1
                 End If
 
             End While
